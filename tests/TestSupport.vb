@@ -10,6 +10,7 @@ Imports ElnetoShared
 Public MustInherit Class TestBase
     Protected Mailbox As String
     Protected App As Outlook.Application
+    Protected Watcher As IModuleAPI
 
     <SetUp>
     Public Sub NewMailboxAndSettings()
@@ -25,6 +26,8 @@ Public MustInherit Class TestBase
 
     <TearDown>
     Public Sub CloseForms()
+        If Watcher IsNot Nothing Then Watcher.YSShutdown()
+        Watcher = Nothing
         For Each form As Form In Application.OpenForms.Cast(Of Form)().ToList()
             form.Dispose()
         Next
@@ -75,10 +78,11 @@ Public MustInherit Class TestBase
     End Function
 
     ''' <summary>The watcher module as the engine starts it: created by ProgId, started, and an explorer opened.</summary>
-    Protected Function StartWatcher() As IModuleAPI
-        Dim watcher As IModuleAPI = CreateObject("CWatchFolders_NET.CWatchFolders")
-        watcher.YSStartup(New Example.Engine(App))
-        watcher.YSExplorerOpen(App.ActiveExplorer())
-        Return watcher
+    ''' <returns>The hidden window that checks and reports.</returns>
+    Protected Function StartWatcher() As Object
+        Watcher = CreateObject("CWatchFolders_NET.CWatchFolders")
+        Watcher.YSStartup(New Example.Engine(App))
+        Watcher.YSExplorerOpen(App.ActiveExplorer())
+        Return Application.OpenForms.Cast(Of Form)().Last(Function(f) f.Name = "frmDisplayMessage")
     End Function
 End Class

@@ -105,6 +105,8 @@ Module RefreshTimer
                 ' current culture's format, so a culture change between runs can make it
                 ' unparsable.
                 If IsDate(lastUpdated) Then    'Protect against bad strings
+                    messageHeader = "The following items have been changed recently:"
+                    messageBody = "The following items have been changed recently:"
                     For i = 1 To folderCount
                         folderId = GetSetting(CYSUtil.YSUtil_GetAppTitle(), m_section, "FolderEntryId" & i, "Uninitialized")
                         errorhere = 8
@@ -138,13 +140,8 @@ Module RefreshTimer
                             errorhere = 16
                             WriteToLog("RefreshTimer.TimerOccurred", "Raw count of changed items since " & lastUpdated & ": " & olFoundItems.Count)
                             If olFoundItems.Count > 0 Then  'has changed items
-                                messageHeader = "The following items have been changed recently:"
-                                messageBody = "The following items have been changed recently:"
-                                ' The header, body and count restart for every folder whose
-                                ' Restrict returns items. After the loop they hold only the last
-                                ' such folder. folderName holds the last folder that was visited,
-                                ' which is the name the email subject uses.
-                                recentCount = 0
+                                ' folderName holds the last folder that was visited, which is
+                                ' the name the email subject uses.
                                 For j = 1 To olFoundItems.Count
                                     errorhere = 18
                                     Dim olItem As Object = olFoundItems.Item(j)

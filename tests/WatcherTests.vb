@@ -32,14 +32,6 @@ Public Class WatchingTests
         File.Delete(Report)
     End Sub
 
-    ''' <summary>Starts watching the Inbox; the first check is done and the next one looks back an hour.</summary>
-    Private Function WatchInbox() As Object
-        Save("FolderCount", "1")
-        Dim window As Object = StartWatcher()
-        Save("FolderLastCheck", CStr(Now.AddHours(-1)))
-        Return window
-    End Function
-
     ''' <summary>Watches the Inbox (by default) and Sent Items; the last check was an hour ago.</summary>
     Private Sub WatchInboxAndSentItems()
         Save("FolderCount", "2")
@@ -150,19 +142,7 @@ Public Class WatchingTests
     Public Sub TheSoundFileIsPlayedOnlyWhenWanted()
         Dim window As Object = WatchInbox()
         WriteItem("Inbox", "a.txt", Now.AddMinutes(-30), "Subject: Ring")
-        Dim sound As String = Path.Combine(Mailbox, "ring.wav")
-        Dim samples(799) As Byte
-        Using wave As New BinaryWriter(File.Create(sound))
-            wave.Write(Text.Encoding.ASCII.GetBytes("RIFF"))
-            wave.Write(36 + samples.Length)
-            wave.Write(Text.Encoding.ASCII.GetBytes("WAVEfmt "))
-            For Each value As Integer In {16, &H10001, 8000, 16000, &H100002}
-                wave.Write(value)
-            Next
-            wave.Write(Text.Encoding.ASCII.GetBytes("data"))
-            wave.Write(samples.Length)
-            wave.Write(samples)
-        End Using
+        Dim sound As String = WriteWave()
         Save("WAVFilePathName", sound)
         Dim untouched As Date = Now.AddDays(-1)
         File.SetLastAccessTime(sound, untouched)
@@ -175,7 +155,7 @@ Public Class WatchingTests
         Save("PlaySoundWanted", "1")
         Save("FolderLastCheck", CStr(Now.AddHours(-1)))
         window.SetTimer()
-        Assert.That(New Constraints.ActualValueDelegate(Of Date)(Function() File.GetLastAccessTime(sound)), [Is].GreaterThan(untouched).After(5000, 100))
+        AssertPlayed(sound, untouched)
     End Sub
 
     <Test>

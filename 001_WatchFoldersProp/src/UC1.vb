@@ -406,7 +406,7 @@ ErrHandler:
 
     End Sub
 
-    Private Sub UserControl_Terminate()
+    Private Sub UserControl_Terminate() Handles MyBase.Disposed
         ' After the session is released, FetchRDOFolderFullPath can no longer resolve folders.
         YSUtil_DestroyComObject(m_rdoSession)
         m_rdoSession = Nothing

@@ -27,6 +27,13 @@ Public Class SettingsPageTests
         Assert.That(Setting("FolderStoreId1"), [Is].EqualTo(inbox.StoreID))
         Assert.That(Named(window, "lstFolderName").Items, [Is].EqualTo({inbox.FolderPath}))
         Assert.That(Named(window, "tabControl1").SelectedIndex, [Is].EqualTo(0))
+        window.Dispose()
+
+        ' A folder whose saved ID is out of date is found again by its standard name.
+        Save("FolderName1", "Sent Items")
+        Save("FolderEntryId1", "476F6E65")
+        window = OpenOptions()
+        Assert.That(Named(window, "lstFolderName").Items, [Is].EqualTo({App.GetNamespace("MAPI").GetDefaultFolder(Outlook.OlDefaultFolders.olFolderSentMail).FolderPath}))
     End Sub
 
     <Test>

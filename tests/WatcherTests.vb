@@ -32,9 +32,10 @@ Public Class WatchingTests
         File.Delete(Report)
     End Sub
 
-    ''' <summary>Watches the Inbox (by default) and Sent Items; the last check was an hour ago.</summary>
+    ''' <summary>Watches the Inbox (by default), Sent Items and a folder gone since; the last check was an hour ago.</summary>
     Private Sub WatchInboxAndSentItems()
-        Save("FolderCount", "2")
+        Save("FolderCount", "3")
+        Save("FolderEntryId3", "476F6E65")
         Save("FolderEntryId1", "Uninitialized")
         Dim sent As Outlook.MAPIFolder = App.GetNamespace("MAPI").GetDefaultFolder(Outlook.OlDefaultFolders.olFolderSentMail)
         Save("FolderEntryId2", sent.EntryID)
@@ -67,6 +68,10 @@ Public Class WatchingTests
         Dim window As Object = StartWatcher()
         Assert.That(window.MessageBody, [Is].Empty)
         Assert.That(File.Exists(Report), [Is].False)
+        Save("FolderLastCheck", "unreadable")
+        window.SetTimer()
+        Assert.That(window.MessageBody, [Is].Empty)
+        Assert.That(IsDate(Setting("FolderLastCheck")), [Is].True)
 
         WatchInboxAndSentItems()
         WriteItem("Inbox", "old.txt", Now.AddHours(-2), "Subject: Before the last check")

@@ -7,6 +7,9 @@ Public Class WatcherTests
 
     <Test>
     Public Sub StartupSavesTheAddInIdAndShutdownClearsOnce()
+        Dim log As String = ElnetoShared.YSUtil_GetAppDataFolder(False) & "Engine.log"
+        Dim stops As Func(Of Integer) = Function() If(File.Exists(log), File.ReadAllLines(log).Count(Function(l) l.Contains("is stopping")), 0)
+        Dim before As Integer = stops()
         Dim watcher As IModuleAPI = CreateObject("CWatchFolders_NET.CWatchFolders")
         Dim engine As Object = New Example.Engine(App)
         watcher.YSStartup(engine)
@@ -15,9 +18,8 @@ Public Class WatcherTests
 
         watcher.YSExplorerOpen(App.ActiveExplorer())
         watcher.YSShutdown()
-        Dim logged As Integer = File.ReadAllLines(ElnetoShared.YSUtil_GetAppDataFolder(False) & "Engine.log").Count(Function(l) l.Contains("is stopping"))
         watcher.YSShutdown()
-        Assert.That(File.ReadAllLines(ElnetoShared.YSUtil_GetAppDataFolder(False) & "Engine.log").Count(Function(l) l.Contains("is stopping")), [Is].EqualTo(logged))
+        Assert.That(stops(), [Is].EqualTo(before + 1))
     End Sub
 
 End Class

@@ -16,13 +16,14 @@ Public Class SettingsPageTests
     <Test>
     Public Sub OpeningWritesTheDefaultsThenListsTheWatchedInboxByItsPath()
         Dim first As Form = OpenOptions()
+        Dim inbox As Outlook.MAPIFolder = App.GetNamespace("MAPI").GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox)
         Assert.That(Setting("RefreshFrequency"), [Is].EqualTo("120"))
         Assert.That(Named(first, "txtRefreshFrequency").Text, [Is].EqualTo("120"))
         Assert.That(Named(first, "chkdisplayNotification").Checked, [Is].True)
+        Assert.That(Named(first, "lstFolderName").Items, [Is].EqualTo({inbox.FolderPath}))
         first.Dispose()
 
         Dim window As Form = OpenOptions()
-        Dim inbox As Outlook.MAPIFolder = App.GetNamespace("MAPI").GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox)
         Assert.That(Setting("FolderEntryId1"), [Is].EqualTo(inbox.EntryID))
         Assert.That(Setting("FolderStoreId1"), [Is].EqualTo(inbox.StoreID))
         Assert.That(Named(window, "lstFolderName").Items, [Is].EqualTo({inbox.FolderPath}))
@@ -107,6 +108,9 @@ Public Class SettingsPageTests
         AnswerDialogs(ClickButton("OK"), ClickButton("OK"))
         Page(window).Apply()
         frequency.Text = "0"
+        AnswerDialogs(ClickButton("OK"))
+        Page(window).Apply()
+        frequency.Text = "99999999999"
         AnswerDialogs(ClickButton("OK"))
         Page(window).Apply()
         frequency.Text = "3"

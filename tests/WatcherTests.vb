@@ -22,6 +22,18 @@ Public Class WatcherTests
         Assert.That(stops(), [Is].EqualTo(before + 1))
     End Sub
 
+    <Test>
+    Public Sub TheMessageLogKeepsEarlierMessages()
+        Dim log As String = Path.Combine(My.Computer.FileSystem.SpecialDirectories.MyDocuments, "Elneto Software", "WatchOutlookFolderLog.txt")
+        Directory.CreateDirectory(Path.GetDirectoryName(log))
+        File.Delete(log)
+        Dim logMessage As Reflection.MethodInfo = GetType(Global.WatchFolders.CWatchFolders).Assembly.GetType("WatchFolders.RefreshTimer").GetMethod("LogMessage")
+        For Each message As String In {"first ", "second"}
+            Assert.That(logMessage.Invoke(Nothing, {message}), [Is].True)
+        Next
+        Assert.That(File.ReadAllText(log), [Is].EqualTo("first second"))
+    End Sub
+
 End Class
 
 Public Class WatchingTests
@@ -130,7 +142,7 @@ Public Class WatchingTests
         Assert.That(window.Visible, [Is].True)
         Dim inbox As Outlook.MAPIFolder = App.GetNamespace("MAPI").GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox)
         Dim entryId As String = inbox.Items.Item(1).EntryID
-        Assert.That(File.ReadAllText(Report), Does.Contain("<title>Found 1 newly changed items</title>").And.Contains("Folder: " & inbox.FolderPath).And.Contains("From: Tom &amp; Jerry").And.Contains(">Q&amp;A &lt;draft&gt;</a>").And.Contains("href=""outlook:MailItem:" & entryId & ":" & inbox.EntryID & """"))
+        Assert.That(File.ReadAllText(Report), Does.Contain("<title>Found 1 newly changed items</title>").And.Contains("Folder: " & inbox.FolderPath).And.Contains("From: Tom &amp; Jerry").And.Contains(">Q&amp;A &lt;draft&gt;</a>").And.Contains("href=""outlook:MailItem:" & entryId & ":" & inbox.StoreID & """"))
     End Sub
 
     <Test>

@@ -140,8 +140,8 @@ ErrHandler:
         ' Outcomes: non-numeric or below 1 is rejected; 1 to 4 minutes needs a Yes from the user;
         ' 5 or more is accepted. CInt rounds first, so "0.4" becomes 0 and is rejected.
         If IsNumeric(txtRefreshFrequency.Text) Then
-            bGoodValue = True
             iFreq = CInt(txtRefreshFrequency.Text)
+            bGoodValue = True
             If iFreq < 1 Then
                 MsgBox("The smallest number of minutes between refresh is one.", MsgBoxStyle.OkOnly, "Warning")
                 Return False
@@ -174,7 +174,7 @@ ErrHandler:
 ErrHandler:
         YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "WatchFolders.ValidateRefreshFrequency")
         ' On an unexpected error the result is whatever bGoodValue held at that point, False if
-        ' the error came before the numeric check passed.
+        ' the error came before the value was converted, e.g. a number too large for CInt.
         Return bGoodValue
 
     End Function
@@ -459,6 +459,8 @@ ErrHandler:
         m_initializing = True
 
         m_host = theHost
+        ' The defaults, with the Inbox placeholder below, are written on the first run.
+        Call LoadValues()
 
         iLineNo = 4
         'populate the initial inbox id, if it is not already in the registry

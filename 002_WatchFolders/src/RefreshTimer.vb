@@ -124,7 +124,6 @@ Module RefreshTimer
                         If olFolder IsNot Nothing Then
                             WriteToLog("RefreshTimer.TimerOccurred", "Checking folder (" & olFolder.Name & "): " & m_engine.YSFolderPath(olFolder))
                             errorhere = 12
-                            folderName = olFolder.Name
                             ' A new collection is made for each folder because both message
                             ' builders add the EntryID of every non-mail item to it. Each such
                             ' item is added twice, once per builder. The collection is dropped
@@ -140,8 +139,8 @@ Module RefreshTimer
                             errorhere = 16
                             WriteToLog("RefreshTimer.TimerOccurred", "Raw count of changed items since " & lastUpdated & ": " & olFoundItems.Count)
                             If olFoundItems.Count > 0 Then  'has changed items
-                                ' folderName holds the last folder that was visited, which is
-                                ' the name the email subject uses.
+                                ' folderName holds the last folder with a reported item, which
+                                ' is the name the email subject uses.
                                 For j = 1 To olFoundItems.Count
                                     errorhere = 18
                                     Dim olItem As Object = olFoundItems.Item(j)
@@ -162,6 +161,7 @@ Module RefreshTimer
                                             ' and added to the summaries.
                                             If FilterCheck(olItem) Then    'Filter notifications if so desired
                                                 recentCount = recentCount + 1
+                                                folderName = olFolder.Name
                                                 ' The separator depends on the item's position j in
                                                 ' the restricted set, not on how many items passed
                                                 ' the filter.
@@ -403,11 +403,11 @@ ErrorHandler:
             errorhere = 10
             safeMailItem.item = olItem
             errorhere = 12
-            ' This link has the form outlook:<type name>:<item EntryID>:<parent folder EntryID>,
-            ' for example outlook:MailItem:<id>:<folder id>. It differs from the link
+            ' This link has the form outlook:<type name>:<item EntryID>:<parent folder StoreID>,
+            ' for example outlook:MailItem:<id>:<store id>. It differs from the link
             ' DevelopMessage builds.
             sMessage = "<br /><br />Folder: " & HtmlText(folderPath) & "<br />" & "Received Date: " & olItem.ReceivedTime & "<br />" & "From: " & HtmlText(safeMailItem.SenderName) & "<br />" & "Subject: " & _
-                "<a href=" & Chr(34) & "outlook:" & CYSUtil.OutlookTypeName(olItem) & ":" & olItem.EntryId & ":" & olItem.Parent.EntryId & Chr(34) & ">" & _
+                "<a href=" & Chr(34) & "outlook:" & CYSUtil.OutlookTypeName(olItem) & ":" & olItem.EntryId & ":" & olItem.Parent.StoreID & Chr(34) & ">" & _
                 HtmlText(safeMailItem.Subject) & "</a>"
 
             errorhere = 14
@@ -456,10 +456,10 @@ ErrorHandler:
                 subjectInfo = olItem.Subject
             End If
             errorhere = 30
-            ' The parent folder EntryID is read for every item, so an item whose parent cannot be
+            ' The parent folder StoreID is read for every item, so an item whose parent cannot be
             ' reached sends this builder to its handler.
             sMessage = "<br /><br />Folder: " & HtmlText(folderPath) & "<br />" & _
-                       "Item: " & "<a href=" & Chr(34) & "outlook:" & CYSUtil.OutlookTypeName(olItem) & ":" & olItem.EntryId & ":" & olItem.Parent.EntryId & Chr(34) & ">" & HtmlText(subjectInfo) & "</a>" & "<br />" & _
+                       "Item: " & "<a href=" & Chr(34) & "outlook:" & CYSUtil.OutlookTypeName(olItem) & ":" & olItem.EntryId & ":" & olItem.Parent.StoreID & Chr(34) & ">" & HtmlText(subjectInfo) & "</a>" & "<br />" & _
                         contactInfo & _
                         "Last Changed By: " & HtmlText(lastModifiedBy) & "<br />" & _
                         "Last Modified At: " & modifiedInfo
@@ -812,11 +812,10 @@ ErrorHandler:
         sMessage = message
         fname = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\Elneto Software\WatchOutlookFolderLog.txt"
         If My.Computer.FileSystem.FileExists(fname) Then
-            ' OpenTextFileWriter is called with append False on an existing file, so the file is
-            ' overwritten with this single message. Only a missing file is opened with append
-            ' True. No newline is added. If the Elneto Software folder does not exist, the
-            ' handler runs and the function returns False.
-            wFile = My.Computer.FileSystem.OpenTextFileWriter(fname, False)
+            ' The message is added to the end of an existing file. No newline is added. If the
+            ' Elneto Software folder does not exist, the handler runs and the function returns
+            ' False.
+            wFile = My.Computer.FileSystem.OpenTextFileWriter(fname, True)
         Else
             wFile = My.Computer.FileSystem.OpenTextFileWriter(fname, True)   'Create a new file
         End If

@@ -151,7 +151,7 @@ ErrorHandler:
         On Error Resume Next
         item = olNS.GetItemFromID(entryId)
         If item Is Nothing Then
-            item = olNS.GetItemFromID(storeId)
+            item = olNS.GetItemFromID(entryId, storeId)
         End If
 
         If Not item Is Nothing Then

@@ -95,9 +95,9 @@ ErrorHandler:
 
             ' This is a late-bound COM object created by ProgID. If creation fails, control jumps
             ' to the handler.
-            Dim thingy As Object = CreateObject("SSOutlook.SSMAPIUtils")
-            thingy.Cleanup()
-            thingy = Nothing
+            Dim mapiUtils As Object = CreateObject("SSOutlook.SSMAPIUtils")
+            mapiUtils.Cleanup()
+            mapiUtils = Nothing
             m_engine = Nothing
         End If
 

@@ -138,10 +138,10 @@ ErrorHandler:
         RefreshTimer.WriteToLog("LinkClicked", "Destination URL: " & hrefValue)
         ' The href needs at least four colon-separated parts: index 1 is a type, 2 an entry ID, 3
         ' a store ID. Fewer parts raise an error that reaches the handler.
-        Dim temp() As String = hrefValue.Split(":")
-        Dim hrefType As String = temp(1)
-        Dim entryId As String = temp(2)
-        Dim storeId As String = temp(3)
+        Dim hrefParts() As String = hrefValue.Split(":")
+        Dim hrefType As String = hrefParts(1)
+        Dim entryId As String = hrefParts(2)
+        Dim storeId As String = hrefParts(3)
 
         Dim olNS As Outlook.NameSpace
         olNS = m_olApp.GetNamespace("MAPI")
@@ -174,9 +174,9 @@ ErrorHandler:
             RefreshTimer.TimerOccurred()
 
             If RefreshTimer.m_messageBody <> "" Then
-                Dim frequency As Integer = GetSetting(CYSUtil.YSUtil_GetAppTitle, "WatchFolders", "DisplayNotification", "0")
+                Dim displayNotification As Integer = GetSetting(CYSUtil.YSUtil_GetAppTitle, "WatchFolders", "DisplayNotification", "0")
                 ' Zero suppresses the display, but the message text stays in RefreshTimer.
-                If frequency = 0 Then Exit Sub
+                If displayNotification = 0 Then Exit Sub
 
                 Me.Visible = True
                 Dim dataFolder As String = CYSUtil.YSUtil_GetAppDataFolder(False)

@@ -219,11 +219,11 @@ Module RefreshTimer
         End If
         olNamespace = Nothing
         'Clean Up Resources
-        Dim testMAPIUtils As Redemption.MAPIUtils = CreateObject("SSOutlook.SSMAPIUtils")
+        Dim mapiUtils As Redemption.MAPIUtils = CreateObject("SSOutlook.SSMAPIUtils")
         ' This cleanup runs on every tick that reaches here, including ticks that checked no
         ' folder.
-        testMAPIUtils.Cleanup()
-        testMAPIUtils = Nothing
+        mapiUtils.Cleanup()
+        mapiUtils = Nothing
         WriteToLog("RefreshTimer.TimerOccurred", "Leaving timer")
         Exit Sub
 ' errorhere is a progress marker set before each risky step, not a source line. The message box
@@ -805,11 +805,8 @@ ErrorHandler:
     'Log the incoming message to a log file in My Docs
     Public Function LogMessage(ByRef message As String) As Boolean
         On Error GoTo ErrorHandler
-        Dim sMessage As String
-        Dim returnValue As Boolean = False
         Dim wFile As IO.StreamWriter
         Dim fname As String
-        sMessage = message
         fname = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\Elneto Software\WatchOutlookFolderLog.txt"
         If My.Computer.FileSystem.FileExists(fname) Then
             ' The message is added to the end of an existing file. No newline is added. If the
@@ -819,7 +816,7 @@ ErrorHandler:
         Else
             wFile = My.Computer.FileSystem.OpenTextFileWriter(fname, True)   'Create a new file
         End If
-        wFile.Write(sMessage)
+        wFile.Write(message)
         wFile.Flush()
         wFile.Close()
         LogMessage = True

@@ -103,21 +103,21 @@ ErrHandler:
     End Sub
 
 #End Region
-#Region ""
+#Region "EmailTo"
 
     Private Sub txtEmailTo_TextChanged(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles txtEmailTo.TextChanged
         SetDirty()
     End Sub
 
 #End Region
-#Region ""
+#Region "DisplayNotification"
 
     Private Sub chkDisplayNotification_CheckStateChanged(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles chkdisplayNotification.CheckStateChanged
         SetDirty()
     End Sub
 
 #End Region
-#Region ""
+#Region "RefreshFrequency"
 
     Private Sub txtRefreshFrequency_TextChanged(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles txtRefreshFrequency.TextChanged
         ' Only edits made after loading count as a change. Values set by LoadValues must not
@@ -262,7 +262,7 @@ ErrHandler:
     End Sub
 
 #End Region
-#Region ""
+#Region "PlaySound"
 
     Private Sub chkPlaySound_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkPlaySound.CheckedChanged
         If Me.chkPlaySound.CheckState = CheckState.Checked Then
@@ -443,7 +443,7 @@ ErrHandler:
 
         'This is called after the UserControl_Initialize() and before the UserControl_Show()
 
-        Dim lTemp As Integer
+        Dim iFolderCount As Integer
         Dim oNewFolder As CFolder
         Dim iCtr As Integer
         Dim sEID As String
@@ -476,13 +476,13 @@ ErrHandler:
                 Dim oNS As Microsoft.Office.Interop.Outlook.NameSpace
                 Dim oFolder As Microsoft.Office.Interop.Outlook.Folder
 
-                oApp = CType(m_host.OutlookApplication, Microsoft.Office.Interop.Outlook.Application)
+                oApp = m_host.OutlookApplication
                 oNS = oApp.GetNamespace("MAPI")
                 oFolder = oNS.GetDefaultFolder(Microsoft.Office.Interop.Outlook.OlDefaultFolders.olFolderInbox)
 
                 If Not (oFolder Is Nothing) Then
-                    SaveSetting(YSUtil_GetAppTitle, "WatchFolders", "FolderEntryId1", CType(oFolder, Microsoft.Office.Interop.Outlook.MAPIFolder).EntryID)
-                    SaveSetting(YSUtil_GetAppTitle, "WatchFolders", "FolderStoreId1", CType(oFolder, Microsoft.Office.Interop.Outlook.MAPIFolder).StoreID)
+                    SaveSetting(YSUtil_GetAppTitle, "WatchFolders", "FolderEntryId1", oFolder.EntryID)
+                    SaveSetting(YSUtil_GetAppTitle, "WatchFolders", "FolderStoreId1", oFolder.StoreID)
                 End If
 
                 oFolder = Nothing
@@ -495,7 +495,7 @@ ErrHandler:
         ' FolderCount limits how many numbered keys are read. Higher-numbered
         ' FolderName/FolderEntryId/FolderStoreId keys left over from a longer earlier list are
         ' ignored. A non-numeric value makes CInt raise into LoadErrHandler.
-        lTemp = CInt(GetSetting(YSUtil_GetAppTitle, "WatchFolders", "FolderCount", "0"))
+        iFolderCount = CInt(GetSetting(YSUtil_GetAppTitle, "WatchFolders", "FolderCount", "0"))
         iLineNo = 16
 
         WriteToLog("LoadValues", "Establishing RDOSession")
@@ -521,7 +521,7 @@ ErrHandler:
         'blank out any previous items in the list
         Me.lstFolderName.ClearItems()
         'add any folders found in the saved settings
-        For iCtr = 1 To lTemp
+        For iCtr = 1 To iFolderCount
             sFName = GetSetting(YSUtil_GetAppTitle, "WatchFolders", "FolderName" & CStr(iCtr), "Not Found")
             If sFName <> "Not Found" Then
                 sEID = GetSetting(YSUtil_GetAppTitle, "WatchFolders", "FolderEntryId" & CStr(iCtr), "Not Found")

@@ -808,14 +808,10 @@ ErrorHandler:
         Dim wFile As IO.StreamWriter
         Dim fname As String
         fname = My.Computer.FileSystem.SpecialDirectories.MyDocuments & "\Elneto Software\WatchOutlookFolderLog.txt"
-        If My.Computer.FileSystem.FileExists(fname) Then
-            ' The message is added to the end of an existing file. No newline is added. If the
-            ' Elneto Software folder does not exist, the handler runs and the function returns
-            ' False.
-            wFile = My.Computer.FileSystem.OpenTextFileWriter(fname, True)
-        Else
-            wFile = My.Computer.FileSystem.OpenTextFileWriter(fname, True)   'Create a new file
-        End If
+        ' The message is added to the end of the file, which is created when missing. No newline
+        ' is added. If the Elneto Software folder does not exist, the handler runs and the
+        ' function returns False.
+        wFile = My.Computer.FileSystem.OpenTextFileWriter(fname, True)
         wFile.Write(message)
         wFile.Flush()
         wFile.Close()
